@@ -87,6 +87,8 @@ Module ClassCompression
     End Function
 
     Private Function EntradaDentroDe(pathOUT As String, entryName As String) As Boolean
+        pathOUT = pathOUT.Replace("\"c, Path.DirectorySeparatorChar)
+        entryName = entryName.Replace("\"c, Path.DirectorySeparatorChar)
         Dim basePath As String = Path.GetFullPath(If(String.IsNullOrEmpty(pathOUT), ".", pathOUT))
         If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
             basePath += Path.DirectorySeparatorChar
