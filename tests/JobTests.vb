@@ -10,6 +10,7 @@ Public Class JobTests
         Assert.Equal("Upgrade Automatico - Version: 1.0.0", initial.Text)
         Assert.Equal("http://127.0.0.1:" & Port & "/install/", data.URL)
         Assert.Equal("1.2.3", data.Version)
+        Assert.Equal("1.0.0", data.CurrentVersion)
     End Sub
 
     <Fact>
