@@ -15,11 +15,12 @@ Public Class INIFiles
         Dim inSection As Boolean = False
         For Each line As String In File.ReadAllLines(_Path)
             line = line.Trim()
+            Dim equals As Integer = line.IndexOf("=")
             If line.StartsWith("[") And line.EndsWith("]") Then
                 inSection = String.Equals(line.Substring(1, line.Length - 2).Trim(), Section, StringComparison.OrdinalIgnoreCase)
-            ElseIf inSection And Not line.StartsWith(";") And line.IndexOf("=") > 0 Then
-                If String.Equals(line.Substring(0, line.IndexOf("=")).Trim(), Key, StringComparison.OrdinalIgnoreCase) Then
-                    Return line.Substring(line.IndexOf("=") + 1).Trim()
+            ElseIf inSection And Not line.StartsWith(";") And equals > 0 Then
+                If String.Equals(line.Substring(0, equals).Trim(), Key, StringComparison.OrdinalIgnoreCase) Then
+                    Return line.Substring(equals + 1).Trim()
                 End If
             End If
         Next
