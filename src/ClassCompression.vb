@@ -86,7 +86,7 @@ Module ClassCompression
         Return True
     End Function
 
-    Private Function EntradaDentroDe(pathOUT As String, entryName As String) As Boolean
+    Friend Function EntradaDentroDe(pathOUT As String, entryName As String) As Boolean
         pathOUT = pathOUT.Replace("\"c, Path.DirectorySeparatorChar)
         entryName = entryName.Replace("\"c, Path.DirectorySeparatorChar)
         Dim basePath As String = Path.GetFullPath(If(String.IsNullOrEmpty(pathOUT), ".", pathOUT))

@@ -41,11 +41,14 @@ Module DeleteFiles
 
     'Rutina para borrado de archivos
     Sub DeleteListFiles(ClassLF As ClassFiles(), pathFile As String)
+        If IsNothing(ClassLF) Then Exit Sub
         For Each cls In ClassLF
             Try
                 If Not IsNothing(cls) Then
                     HandleLog.WriteLog("Name", "Nombre: " + pathFile + cls.Name)
-                    If (Directory.Exists(pathFile + cls.Name)) Then
+                    If Not ClassCompression.EntradaDentroDe(pathFile, cls.Name) Then
+                        HandleLog.WriteLog("Error", "Ruta fuera del directorio destino: " + cls.Name)
+                    ElseIf (Directory.Exists(pathFile + cls.Name)) Then
                         Directory.Delete(pathFile + cls.Name, True)
                     ElseIf (File.Exists(pathFile + cls.Name)) Then
                         File.Delete(pathFile + cls.Name)

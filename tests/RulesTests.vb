@@ -44,12 +44,17 @@ Public Class RulesTests
 
     <Fact>
     Sub DeleteListFilesRemovesTheListedFileAndFolderAndLogsAMissingName()
-        File.WriteAllText("lista\deletefiles.txt", "archivo.txt" & vbLf & "carpeta" & vbLf & "falta.txt" & vbLf)
-        File.WriteAllText("borrar\archivo.txt", "x")
-        Directory.CreateDirectory("borrar\carpeta")
-        DeleteFiles.DeleteListFiles(DeleteFiles.getNameList("lista\"), "borrar\")
-        Assert.False(File.Exists("borrar\archivo.txt"))
-        Assert.False(Directory.Exists("borrar\carpeta"))
+        'La carpeta se escribe con / para que aqui ../ salga de ella, como ..\ en Windows
+        File.WriteAllText("lista\deletefiles.txt", "archivo.txt" & vbLf & "carpeta" & vbLf & "falta.txt" & vbLf & "../conservar.txt" & vbLf)
+        File.WriteAllText("conservar.txt", "x")
+        Directory.CreateDirectory("borrar/carpeta")
+        File.WriteAllText("borrar/archivo.txt", "x")
+        DeleteFiles.DeleteListFiles(DeleteFiles.getNameList("lista\"), "borrar/")
+        Assert.False(File.Exists("borrar/archivo.txt"))
+        Assert.False(Directory.Exists("borrar/carpeta"))
         Assert.Contains("No exite archivo: falta.txt", LogText())
+        Assert.True(File.Exists("conservar.txt"))
+        'Sin lista que leer no hay nada que borrar
+        DeleteFiles.DeleteListFiles(DeleteFiles.getNameList("falta\"), "borrar/")
     End Sub
 End Class
