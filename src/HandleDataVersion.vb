@@ -42,7 +42,7 @@ Module HandleDataVersion
                 PathServer = PathServer + "/"
             End If
 
-            If PathServer.IndexOf("http://") = -1 Then
+            If PathServer.IndexOf("http://") = -1 And PathServer.IndexOf("https://") = -1 Then
                 PathServer = "http://" + PathServer
             End If
         Catch ex As Exception

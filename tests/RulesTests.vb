@@ -4,6 +4,7 @@ Public Class RulesTests
     Sub FormatPathMakesAnHttpFolder()
         Assert.Equal("http://updates.example/", FormatPath("updates.example"))
         Assert.Equal("http://host/install/", FormatPath("http://host\install"))
+        Assert.Equal("https://host/", FormatPath("https://host"))
         Assert.Equal("", FormatPath(""))
     End Sub
 
