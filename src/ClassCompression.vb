@@ -52,18 +52,19 @@ Module ClassCompression
                         If Not EntradaDentroDe(pathOUT, aZipEntry.Name) Then
                             Throw New IOException("Ruta de entrada fuera del directorio destino: " + aZipEntry.Name)
                         End If
-                        Dim outStream As IO.FileStream = File.Create(pathOUT + aZipEntry.Name)
-                        lenAutoEntry = aZipEntry.Size()
-                        ReDim ReadFile(0 To lenAutoEntry - 1)
-                        While True
-                            lenAutoEntry = AZipInputStream.Read(ReadFile, 0, ReadFile.Length)
-                            If lenAutoEntry > 0 Then
-                                outStream.Write(ReadFile, 0, CInt(lenAutoEntry))
-                            Else
-                                Exit While
-                            End If
-                        End While
-                        outStream.Close()
+                        Using outStream As IO.FileStream = File.Create(pathOUT + aZipEntry.Name)
+                            lenAutoEntry = aZipEntry.Size()
+                            ReDim ReadFile(0 To If(lenAutoEntry < 0, 4096, lenAutoEntry) - 1)
+                            While True
+                                lenAutoEntry = AZipInputStream.Read(ReadFile, 0, ReadFile.Length)
+                                If lenAutoEntry > 0 Then
+                                    outStream.Write(ReadFile, 0, CInt(lenAutoEntry))
+                                Else
+                                    Exit While
+                                End If
+                            End While
+                            outStream.Close()
+                        End Using
                         HandleLog.WriteLog("Descomprimido", "Nombre Archivo: " + pathOUT + aZipEntry.Name)
                     Catch e As Exception
                         HandleLog.WriteLog("Error", "Error al descomprimir: " + e.ToString())
@@ -81,6 +82,8 @@ Module ClassCompression
         Catch ex As Exception
             HandleLog.WriteLog("Error", "Error Zip " + ex.ToString())
             Return False
+        Finally
+            AZipInputStream.Close()
         End Try
 
         Return True

@@ -36,7 +36,7 @@ Public Class RulesTests
     Sub UnzipFillsADestinationEndingInBackslashAndRefusesEntriesLeavingIt()
         Dim folder = Path.Combine(Directory.GetCurrentDirectory(), "zip") & Path.DirectorySeparatorChar
         Directory.CreateDirectory(folder)
-        File.WriteAllBytes(folder & "paquete.zip", MakeZip("bin/", "bin/prog.txt", "../fuera.txt"))
+        File.WriteAllBytes(folder & "paquete.zip", MakeZip(True, "bin/", "bin/prog.txt", "../fuera.txt"))
         ClassCompression.DesComprimirArchivos(folder, "destino\", "paquete.zip")
         Assert.Equal("bin/prog.txt", File.ReadAllText("destino\bin/prog.txt"))
         Assert.Contains("fuera del directorio destino: ../fuera.txt", LogText())

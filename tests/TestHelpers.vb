@@ -11,10 +11,11 @@ Module TestHelpers
         File.Delete(Path.GetTempPath() & version & ".zip")
     End Sub
 
-    'Un zip con las entradas dadas; cada archivo tiene su nombre por contenido, deletefiles.txt nombra viejo.txt
-    Function MakeZip(ParamArray entries() As String) As Byte()
+    'Un zip con las entradas dadas; cada archivo tiene su nombre por contenido, deletefiles.txt nombra viejo.txt.
+    'streamed lo escribe como a un flujo sin posicion (los tamaños van tras cada entrada): un CryptoStream con un hash pasa los bytes tal cual
+    Function MakeZip(streamed As Boolean, ParamArray entries() As String) As Byte()
         Using buffer As New MemoryStream()
-            Using zip As New ZipArchive(buffer, ZipArchiveMode.Create)
+            Using zip As New ZipArchive(If(streamed, New CryptoStream(buffer, MD5.Create(), CryptoStreamMode.Write), CType(buffer, Stream)), ZipArchiveMode.Create)
                 For Each name In entries
                     Dim entry = zip.CreateEntry(name)
                     If Not name.EndsWith("/") Then
@@ -34,7 +35,7 @@ Module TestHelpers
         Server = New HttpListener()
         Server.Prefixes.Add("http://127.0.0.1:" & Port & "/")
         Server.Start()
-        Dim package = MakeZip("deletefiles.txt", "bin/", "bin/prog.txt", "leeme.txt")
+        Dim package = MakeZip(False, "deletefiles.txt", "bin/", "bin/prog.txt", "leeme.txt")
         Dim worker As New Threading.Thread(
             Sub()
                 While True
