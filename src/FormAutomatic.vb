@@ -67,7 +67,7 @@ Public Class FormAutomatic
                 ' Sum to current position within the stream
                 pos += count
                 Dim part As Double = pos / total
-                curPos = part * 100
+                If total > 0 Then curPos = part * 100
 
                 If count = 0 Then
                     Exit Do
@@ -118,6 +118,8 @@ Public Class FormAutomatic
             'Catch en caso de error
         Catch ex As Exception
             FlagError = True
+            fs.Close()
+            response.Close()
             Me.ListBox1.Items.Add("Error al descargar, Abrir nuevamente la aplicacion")
             Me.ListBox1.Items.Add("Error: " + ex.ToString())
             Application.DoEvents()
@@ -245,6 +247,8 @@ Public Class FormAutomatic
             End If
 
         Catch ex As Exception
+            HandleLog.WriteLog("Error", "Error: " + ex.ToString())
+            Application.Exit()
         End Try
     End Sub
 
