@@ -32,6 +32,8 @@ Public Class FormInitial
                 MessageBox.Show("El Server es Vacio", "Error")
             End If
         Catch ex As Exception
+            HandleLog.WriteLog("Error", "Error: " + ex.ToString())
+            MessageBox.Show(ex.Message, "Error")
         End Try
     End Sub
 

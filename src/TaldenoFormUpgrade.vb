@@ -96,7 +96,7 @@ Public Class TaldenoFormUpgrade
             position += read
 
             Dim percent1 As Double = position / length
-            percent = Math.Round(percent1 * 100)
+            If length > 0 Then percent = Math.Round(percent1 * 100)
 
             Me.Invoke(d1, New Object() {length, position, percent, speed})
 
@@ -234,6 +234,7 @@ Public Class TaldenoFormUpgrade
     End Sub
 
     Private Sub btnRetry_Click(sender As Object, e As EventArgs) Handles btnRetry.Click
+        btnRetry.Enabled = False
         StartDownload()
     End Sub
 End Class
