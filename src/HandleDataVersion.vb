@@ -57,10 +57,11 @@ Module HandleDataVersion
         Dim CurrentVersion As String = VersionBmonitor
 
         Try
-            Dim objReader As New System.IO.StreamReader(pathVersion)
-            CurrentVersion = objReader.ReadLine().Trim
-            objReader.Close()
-            Return CurrentVersion
+            Using objReader As New System.IO.StreamReader(pathVersion)
+                CurrentVersion = objReader.ReadLine().Trim
+                objReader.Close()
+                Return CurrentVersion
+            End Using
         Catch ex As Exception
         End Try
 
