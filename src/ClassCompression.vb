@@ -52,6 +52,7 @@ Module ClassCompression
                         If Not EntradaDentroDe(pathOUT, aZipEntry.Name) Then
                             Throw New IOException("Ruta de entrada fuera del directorio destino: " + aZipEntry.Name)
                         End If
+                        Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(pathOUT + aZipEntry.Name)))
                         Using outStream As IO.FileStream = File.Create(pathOUT + aZipEntry.Name)
                             lenAutoEntry = aZipEntry.Size()
                             ReDim ReadFile(0 To If(lenAutoEntry < 0, 4096, lenAutoEntry) - 1)

@@ -36,7 +36,8 @@ Public Class RulesTests
     Sub UnzipFillsADestinationEndingInBackslashAndRefusesEntriesLeavingIt()
         Dim folder = Path.Combine(Directory.GetCurrentDirectory(), "zip") & Path.DirectorySeparatorChar
         Directory.CreateDirectory(folder)
-        File.WriteAllBytes(folder & "paquete.zip", MakeZip(True, "bin/", "bin/prog.txt", "../fuera.txt"))
+        'Escrito como flujo (tamaños desconocidos al leer) y sin entrada para la carpeta bin/
+        File.WriteAllBytes(folder & "paquete.zip", MakeZip(True, "bin/prog.txt", "../fuera.txt"))
         ClassCompression.DesComprimirArchivos(folder, "destino\", "paquete.zip")
         Assert.Equal("bin/prog.txt", File.ReadAllText("destino\bin/prog.txt"))
         Assert.Contains("fuera del directorio destino: ../fuera.txt", LogText())
