@@ -4,7 +4,7 @@ Module DeleteFiles
 
     Dim NameFileName As String = "deletefiles.txt"
     ' Verifica la existencia del archivo
-    Function ExitFile(pathFiles As String) As Boolean
+    Function ExistFile(pathFiles As String) As Boolean
         If IO.File.Exists(pathFiles + "\" + NameFileName) Then
             Return True
         Else

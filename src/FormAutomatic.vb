@@ -189,7 +189,7 @@ Public Class FormAutomatic
     Private Sub DeleteFileSonda()
         Directory.CreateDirectory(System.IO.Path.GetTempPath() & _DataBmonitor.Version)
         ClassCompression.DesComprimirArchivos(System.IO.Path.GetTempPath(), (System.IO.Path.GetTempPath() & _DataBmonitor.Version & "\"), _DataBmonitor.Version + ".zip")
-        If (DeleteFiles.ExitFile(System.IO.Path.GetTempPath() & _DataBmonitor.Version)) Then
+        If (DeleteFiles.ExistFile(System.IO.Path.GetTempPath() & _DataBmonitor.Version)) Then
             Dim ClassFiles As ClassFiles() = DeleteFiles.getNameList((System.IO.Path.GetTempPath() & _DataBmonitor.Version & "\"))
             DeleteFiles.DeleteListFiles(ClassFiles, pathDestiny)
         End If
@@ -209,7 +209,7 @@ Public Class FormAutomatic
         HandleSonda.InitializeSonda()
     End Sub
 
-    Private Function IsFormart(ByVal str As String) As Boolean
+    Private Function IsFormat(ByVal str As String) As Boolean
         Dim splitString As String() = str.Split(".")
         If str <> "" Then
             If splitString.Length = 3 Or splitString.Length = 1 Then
@@ -229,7 +229,7 @@ Public Class FormAutomatic
         getPathFile()
         Try
             If _DataBmonitor.Version <> _DataBmonitor.CurrentVersion Then
-                If IsFormart(DataBmonitor.Version) Then
+                If IsFormat(DataBmonitor.Version) Then
                     Me.ListBox1.Items.Add("Comenzando la Descarga...")
                     HandleLog.WriteLog("Upgrade", "Comienza la descarga")
                     HandleLog.WriteLog("Upgrade", "Server: " & Me.pathFileWeb)

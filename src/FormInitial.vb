@@ -19,7 +19,7 @@ Public Class FormInitial
         Try
             validateTextbox()
             If DataBmonitor.URL <> "" Then
-                If IsFormart() Then
+                If IsFormat() Then
                     If TextBox1.Text.Trim() <> "" Then
                         DataBmonitor.Version = TextBox1.Text
                     End If
@@ -37,7 +37,7 @@ Public Class FormInitial
         End Try
     End Sub
 
-    Private Function IsFormart() As Boolean
+    Private Function IsFormat() As Boolean
         Dim splitString As String() = TextBox1.Text().Split(".")
         If splitString.Length = 3 Or splitString.Length = 1 Then
             Return True

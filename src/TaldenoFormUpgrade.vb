@@ -203,7 +203,7 @@ Public Class TaldenoFormUpgrade
         Directory.CreateDirectory(Path.GetTempPath() & _DataBmonitor.Version)
         ClassCompression.DesComprimirArchivos(Path.GetTempPath(), Path.GetTempPath() & _DataBmonitor.Version & "\", _DataBmonitor.Version & ".zip")
 
-        If DeleteFiles.ExitFile(Path.GetTempPath() & _DataBmonitor.Version) Then
+        If DeleteFiles.ExistFile(Path.GetTempPath() & _DataBmonitor.Version) Then
             Dim filesYouWantToDelete As ClassFiles() = DeleteFiles.getNameList(Path.GetTempPath() & _DataBmonitor.Version & "\")
             DeleteFiles.DeleteListFiles(filesYouWantToDelete, pathDestiny)
         End If
