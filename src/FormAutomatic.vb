@@ -205,7 +205,7 @@ Public Class FormAutomatic
         End If
     End Sub
 
-    Private Sub TaldenoFormUpgrade_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub FormAutomatic_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         HandleSonda.InitializeSonda()
     End Sub
 

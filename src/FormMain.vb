@@ -1,14 +1,14 @@
 Public Class FormMain
-    Public Form1 As FormInitial
-    Public Form2 As FormAutomatic
+    Public InitialForm As FormInitial
+    Public AutomaticForm As FormAutomatic
 
     Private Sub FormMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If IsAutomatic() Then
-            Form2 = New FormAutomatic()
-            Form2.ShowDialog()
+            AutomaticForm = New FormAutomatic()
+            AutomaticForm.ShowDialog()
         Else
-            Form1 = New FormInitial()
-            Form1.ShowDialog()
+            InitialForm = New FormInitial()
+            InitialForm.ShowDialog()
         End If
         Application.Exit()
     End Sub

@@ -151,7 +151,7 @@ Public Class TaldenoFormUpgrade
     End Function
 
 
-    Private Sub btn_cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         BackgroundWorker1.Dispose()
         Try
             HandleLog.WriteLog("UPGRADE", "Cancelado por le usuario")
@@ -162,7 +162,7 @@ Public Class TaldenoFormUpgrade
         End Try
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub TaldenoFormUpgrade_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = "Upgrade Manual - Version: 1.0.0"
         If _DataBmonitor.Version <> "" And _DataBmonitor.Version <> _DataBmonitor.CurrentVersion Then
             HandleLog.WriteLog("UPGRADE", "Inicio Actualizacion Manual")
