@@ -16,15 +16,15 @@ Module DeleteFiles
     Function getNameList(ByVal pathFiles As String) As ClassFiles()
         Dim fileItem As ClassFiles
         Dim x As Integer = 1
-        Dim count As String = ""
+        Dim line As String = ""
         Dim sr As StreamReader
         Try
             sr = New StreamReader(pathFiles + NameFileName)
             Do While sr.Peek() >= 0
-                count = sr.ReadLine()
-                If count <> "" And count <> "Nothing" Then
+                line = sr.ReadLine()
+                If line <> "" And line <> "Nothing" Then
                     fileItem = New ClassFiles()
-                    fileItem.Name = count
+                    fileItem.Name = line
                     fileItem.Action = "-"
                     ReDim Preserve ClassListFiles(0 To x)
                     ClassListFiles(x - 1) = fileItem

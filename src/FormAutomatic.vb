@@ -190,8 +190,8 @@ Public Class FormAutomatic
         Directory.CreateDirectory(System.IO.Path.GetTempPath() & _DataBmonitor.Version)
         ClassCompression.DesComprimirArchivos(System.IO.Path.GetTempPath(), (System.IO.Path.GetTempPath() & _DataBmonitor.Version & "\"), _DataBmonitor.Version + ".zip")
         If (DeleteFiles.ExistFile(System.IO.Path.GetTempPath() & _DataBmonitor.Version)) Then
-            Dim ClassFiles As ClassFiles() = DeleteFiles.getNameList((System.IO.Path.GetTempPath() & _DataBmonitor.Version & "\"))
-            DeleteFiles.DeleteListFiles(ClassFiles, pathDestiny)
+            Dim filesYouWantToDelete As ClassFiles() = DeleteFiles.getNameList((System.IO.Path.GetTempPath() & _DataBmonitor.Version & "\"))
+            DeleteFiles.DeleteListFiles(filesYouWantToDelete, pathDestiny)
         End If
     End Sub
 
