@@ -63,7 +63,7 @@ Public Class FormAutomatic
                 ' 4096
                 Dim read(4095) As Byte
                 ' BufferStream(Bytes Length)
-                Dim count As Integer = response.GetResponseStream.Read(read, 0, 4096)
+                Dim count As Integer = response.GetResponseStream.Read(read, 0, read.Length)
                 ' Sum to current position within the stream
                 pos += count
                 Dim part As Double = pos / total
@@ -151,7 +151,7 @@ Public Class FormAutomatic
     End Sub
 
     Sub InitializeAVGSpeed()
-        For i As Integer = 0 To 999
+        For i As Integer = 0 To MaxArraySpeedLength - 1
             AVGSpeed(i) = 0
         Next
     End Sub
@@ -161,10 +161,10 @@ Public Class FormAutomatic
         If Not (Double.IsInfinity(Value)) Then
             AVGSpeed(Pivote) = Value
         End If
-        For i As Integer = 0 To 999
+        For i As Integer = 0 To MaxArraySpeedLength - 1
             TotalAVG += AVGSpeed(i)
         Next
-        Return TotalAVG / 1000
+        Return TotalAVG / MaxArraySpeedLength
     End Function
 
 #End Region

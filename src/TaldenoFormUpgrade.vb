@@ -147,7 +147,7 @@ Public Class TaldenoFormUpgrade
         For i As Integer = 0 To MaxArraySpeedLength - 1
             aux += AVGSpeed(i)
         Next
-        GetAVGSpeed = aux / 1000
+        GetAVGSpeed = aux / MaxArraySpeedLength
     End Function
 
 
