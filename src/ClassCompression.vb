@@ -38,8 +38,7 @@ Module ClassCompression
     End Sub
 
     Public Function DesComprimir(pathIN As String, pathOUT As String) As Boolean
-        Dim FileName As String = pathIN
-        Dim AZipInputStream As ZipInputStream = New ZipInputStream(File.OpenRead(FileName))
+        Dim AZipInputStream As ZipInputStream = New ZipInputStream(File.OpenRead(pathIN))
         Dim aZipEntry As ZipEntry
         Dim ReadFile() As Byte
         Dim lenAutoEntry As Long

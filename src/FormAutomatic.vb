@@ -66,8 +66,7 @@ Public Class FormAutomatic
                 Dim count As Integer = response.GetResponseStream.Read(read, 0, read.Length)
                 ' Sum to current position within the stream
                 pos += count
-                Dim part As Double = pos / total
-                If total > 0 Then curPos = part * 100
+                If total > 0 Then curPos = pos / total * 100
 
                 If count = 0 Then
                     Exit Do

@@ -5,8 +5,6 @@ Module HandleDataVersion
     Dim pathVersion As String = "c:\sonda\version.ini"
 
     Public Function getDataBmonitor() As ClassDataBmonitor
-        Dim url As String = ""
-
         DataBmonitor = New ClassDataBmonitor
 
         server = TALDENOVars.INI.GetString("MAIN", "SERVER", "updates.example")

@@ -95,8 +95,7 @@ Public Class TaldenoFormUpgrade
             Dim read As Integer = response.GetResponseStream().Read(bytes, 0, bytes.Length)
             position += read
 
-            Dim percent1 As Double = position / length
-            If length > 0 Then percent = Math.Round(percent1 * 100)
+            If length > 0 Then percent = Math.Round(position / length * 100)
 
             Me.Invoke(d1, New Object() {length, position, percent, speed})
 
