@@ -40,8 +40,8 @@ Module ClassCompression
     Public Function DesComprimir(pathIN As String, pathOUT As String) As Boolean
         Dim AZipInputStream As ZipInputStream = New ZipInputStream(File.OpenRead(pathIN))
         Dim aZipEntry As ZipEntry
-        Dim ReadFile() As Byte
-        Dim lenAutoEntry As Long
+        Dim buffer() As Byte
+        Dim lenZipEntry As Long
 
         Try
             aZipEntry = AZipInputStream.GetNextEntry()
@@ -53,12 +53,12 @@ Module ClassCompression
                         End If
                         Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(pathOUT + aZipEntry.Name)))
                         Using outStream As IO.FileStream = File.Create(pathOUT + aZipEntry.Name)
-                            lenAutoEntry = aZipEntry.Size()
-                            ReDim ReadFile(0 To If(lenAutoEntry < 0, 4096, lenAutoEntry) - 1)
+                            lenZipEntry = aZipEntry.Size()
+                            ReDim buffer(0 To If(lenZipEntry < 0, 4096, lenZipEntry) - 1)
                             While True
-                                lenAutoEntry = AZipInputStream.Read(ReadFile, 0, ReadFile.Length)
-                                If lenAutoEntry > 0 Then
-                                    outStream.Write(ReadFile, 0, CInt(lenAutoEntry))
+                                lenZipEntry = AZipInputStream.Read(buffer, 0, buffer.Length)
+                                If lenZipEntry > 0 Then
+                                    outStream.Write(buffer, 0, CInt(lenZipEntry))
                                 Else
                                     Exit While
                                 End If

@@ -50,7 +50,7 @@ Public Class FormAutomatic
         Dim sw As New Stopwatch
         Dim speed As Double = -1
         Dim curTimer As Integer = 0
-        Dim curPos As Short = 0
+        Dim percent As Short = 0
         Dim pos As Integer = 0
         Dim pivote As Integer = 0
         InitializeAVGSpeed()
@@ -66,7 +66,7 @@ Public Class FormAutomatic
                 Dim count As Integer = response.GetResponseStream.Read(read, 0, read.Length)
                 ' Sum to current position within the stream
                 pos += count
-                If total > 0 Then curPos = pos / total * 100
+                If total > 0 Then percent = pos / total * 100
 
                 If count = 0 Then
                     Exit Do
